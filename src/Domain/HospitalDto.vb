@@ -1,0 +1,5 @@
+Namespace Cylaza.Mediware.CAS.Domain
+    Public Class HospitalDto
+        Public Property CentralHospital As Boolean
+    End Class
+End Namespace

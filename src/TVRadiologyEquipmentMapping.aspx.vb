@@ -231,7 +231,7 @@ Partial Class DisplaySystem_TVRadiologyEquipmentMapping
     End Sub
 
 
-    <WebMethod()> _
+    <WebMethod(EnableSession:=True)> _
     Public Shared Function LoadAjax(ByVal paramData As Dictionary(Of String, String)) As String
         Dim _PAssessmentBLL As New PAssessmentBLL
         Dim _InvestigationBLL As New InvestigationBLL
@@ -308,6 +308,6 @@ Partial Class DisplaySystem_TVRadiologyEquipmentMapping
 
     Private Shared Function Highlight(ByVal text As Object, ByVal filter As String) As String
         Dim encodedFilter As String = HttpUtility.HtmlEncode(filter)
-        Return Regex.Replace(HttpUtility.HtmlEncode(Convert.ToString(text)), Regex.Escape(encodedFilter), "<span style='color:red'>" + encodedFilter.Replace("$", "$$") + "</span>", RegexOptions.IgnoreCase)
+        Return Regex.Replace(HttpUtility.HtmlEncode(Convert.ToString(text)), Regex.Escape(encodedFilter), "<span style='color:red'>$0</span>", RegexOptions.IgnoreCase)
     End Function
 End Class

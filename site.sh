@@ -3,7 +3,6 @@
 set -e
 cd "$(dirname "$0")"
 ROOT=$PWD RUN=${RUN_DIR:-/tmp/tv-radiology-mapping} PG_PORT=54329 FCGI_PORT=9329 WEB_PORT=8329
-PG_BIN=$(ls -d /usr/lib/postgresql/*/bin 2>/dev/null | tail -1)
 export PATH="$ROOT/stubs:$PATH" SITE_URL="http://127.0.0.1:$WEB_PORT"
 
 install() {
@@ -16,6 +15,7 @@ install() {
 }
 
 stop() {
+    PG_BIN=$(ls -d /usr/lib/postgresql/*/bin 2>/dev/null | tail -1)
     [ -f "$RUN/nginx.pid" ] && kill "$(cat "$RUN/nginx.pid")" 2>/dev/null || true
     pkill -f "socket=tcp:127.0.0.1:$FCGI_PORT" || true
     [ -f "$RUN/pg/postmaster.pid" ] && runuser -u postgres -- "$PG_BIN/pg_ctl" -D "$RUN/pg" -m fast stop || true

@@ -14,24 +14,28 @@ install() {
     dotnet build src/App.vbproj
 }
 
+# Runs one of PostgreSQL's programs as its user postgres.
+pg() {
+    runuser -u postgres -- "$(ls -d /usr/lib/postgresql/*/bin | tail -1)/$1" "${@:2}"
+}
+
 stop() {
-    PG_BIN=$(ls -d /usr/lib/postgresql/*/bin 2>/dev/null | tail -1)
     [ -f "$RUN/nginx.pid" ] && kill "$(cat "$RUN/nginx.pid")" 2>/dev/null || true
     pkill -f "socket=tcp:127.0.0.1:$FCGI_PORT" || true
-    [ -f "$RUN/pg/postmaster.pid" ] && runuser -u postgres -- "$PG_BIN/pg_ctl" -D "$RUN/pg" -m fast stop || true
+    [ -f "$RUN/pg/postmaster.pid" ] && pg pg_ctl -D "$RUN/pg" -m fast stop || true
 }
 
 start() {
     stop
     mkdir -p "$RUN/nginx" && chown postgres "$RUN"
     if [ ! -d "$RUN/pg" ]; then
-        runuser -u postgres -- "$PG_BIN/initdb" -D "$RUN/pg" -A trust -U postgres >/dev/null
+        pg initdb -D "$RUN/pg" -A trust -U postgres >/dev/null
         NEW_DB=1
     fi
-    runuser -u postgres -- "$PG_BIN/pg_ctl" -D "$RUN/pg" -l "$RUN/pg.log" -w start \
+    pg pg_ctl -D "$RUN/pg" -l "$RUN/pg.log" -w start \
         -o "-p $PG_PORT -c listen_addresses=127.0.0.1 -k $RUN"
     if [ -n "$NEW_DB" ]; then
-        "$PG_BIN/createdb" -h 127.0.0.1 -p $PG_PORT -U postgres tvdisplay
+        pg createdb -h 127.0.0.1 -p $PG_PORT -U postgres tvdisplay
         psql -q -v ON_ERROR_STOP=1 -h 127.0.0.1 -p $PG_PORT -U postgres -d tvdisplay -f src/App_Data/schema.sql
     fi
     ln -sf ../stubs/TVLogin.aspx src/TVLogin.aspx

@@ -1,6 +1,8 @@
 ' The page's jobs as a user does them in a browser, on the site and database that "./site.sh test" starts.
 Public Class MappingPageTests
     Private Shared ReadOnly Root As String = FindRoot(AppDomain.CurrentDomain.BaseDirectory)
+    Private Shared ReadOnly ConnectionString As String =
+        XDocument.Load(Path.Combine(Root, "src", "Web.config")).<configuration>.<connectionStrings>.<add>.@connectionString
 
     Public Sub New()
         Sql("DELETE FROM tv_room_mapping")
@@ -11,8 +13,7 @@ Public Class MappingPageTests
     End Function
 
     Private Shared Function Sql(ByVal text As String, ByVal ParamArray values() As Object) As Object
-        Dim config = XDocument.Load(Path.Combine(Root, "src", "Web.config"))
-        Using connection As New NpgsqlConnection(config.<configuration>.<connectionStrings>.<add>.@connectionString),
+        Using connection As New NpgsqlConnection(ConnectionString),
               command As New NpgsqlCommand(text, connection)
             For i As Integer = 0 To values.Length - 1
                 command.Parameters.AddWithValue("p" & i, values(i))

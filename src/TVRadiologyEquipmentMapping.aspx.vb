@@ -40,14 +40,14 @@ Partial Class DisplaySystem_TVRadiologyEquipmentMapping
         Try
             Dim _DtMh As DataTable
             _DtMh = _TVDisplaySystemBLL.GetDisplayRoomMapping(Session("HoCode"), "", "")
-            If IsNothing(_DtMh) Or _DtMh.Rows.Count <= 0 Then
+            If IsNothing(_DtMh) OrElse _DtMh.Rows.Count <= 0 Then
                 DivView.Visible = True
                 divAdd.Visible = True
                 DivNoContent.Visible = True
                 RptView.DataSource = Nothing
                 RptView.DataBind()
             End If
-            If Not IsNothing(_DtMh) And _DtMh.Rows.Count > 0 Then
+            If Not IsNothing(_DtMh) AndAlso _DtMh.Rows.Count > 0 Then
                 DivView.Visible = True
                 DivNoContent.Visible = False
                 RptView.DataSource = _DtMh
@@ -173,7 +173,7 @@ Partial Class DisplaySystem_TVRadiologyEquipmentMapping
                 divBackground.Visible = True
                 Dim _dt As DataTable
                 _dt = _TVDisplaySystemBLL.GetDisplayRoomMapping(Session("HoCode"), e.CommandArgument.ToString, "")
-                If Not IsNothing(_dt) And _dt.Rows.Count > 0 Then
+                If Not IsNothing(_dt) AndAlso _dt.Rows.Count > 0 Then
 
                     FillClinic()
                     hdnTmnSlNo.Value = e.CommandArgument.ToString

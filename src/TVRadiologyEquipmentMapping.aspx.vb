@@ -242,7 +242,7 @@ Partial Class DisplaySystem_TVRadiologyEquipmentMapping
         Try
             If IsNothing(HttpContext.Current.Session("HoCode")) Then
                 sb.AppendLine("<Ul>")
-                sb.AppendLine("<li><a><span style='color:red'>Session Expired</span></a><li>")
+                sb.AppendLine("<li><a><span style='color:red'>Session Expired</span></a></li>")
                 sb.AppendLine("</Ul>")
                 Return sb.ToString
             Else
@@ -256,10 +256,10 @@ Partial Class DisplaySystem_TVRadiologyEquipmentMapping
                             For Each row As DataRow In _DtAccountItems.Rows
                                 sb.AppendLine("<li><a href=""javascript:void(0)"" onclick=""javascript:InsertEquipments('" & JsArg(row("EQ_NAME")) & "','" & JsArg(row("EQ_CODE")) & "','" & JsArg(row("EQ_TYPE")) & "');"">" & Highlight(row("EQ_NAME"), paramData("sFilter").ToString()) & "</a></li>")
                             Next
-                            sb.AppendLine("<Ul>")
+                            sb.AppendLine("</Ul>")
                         Else
                             sb.AppendLine("<Ul>")
-                            sb.AppendLine("<li><a><span style='color:red'>No Equipment Found</span></a><li>")
+                            sb.AppendLine("<li><a><span style='color:red'>No Equipment Found</span></a></li>")
                             sb.AppendLine("</Ul>")
                         End If
                     Case "Room"
@@ -274,15 +274,15 @@ Partial Class DisplaySystem_TVRadiologyEquipmentMapping
                                 For Each row As DataRow In _dtroomType.Rows
                                     sb.AppendLine("<li><a href=""javascript:void(0)"" onclick=""javascript:InsertRooms('" & JsArg(row("TRC_DISPLAYNAME")) & "','" & JsArg(row("TRN_SLNO")) & "','" & JsArg(row("TRC_DESC")) & "');"">" & Highlight(row("TRC_DISPLAYNAME"), paramData("sFilter").ToString()) & "</a></li>")
                                 Next
-                                sb.AppendLine("<Ul>")
+                                sb.AppendLine("</Ul>")
                             Else
                                 sb.AppendLine("<Ul>")
-                                sb.AppendLine("<li><a><span style='color:red'>No Room Found</span></a><li>")
+                                sb.AppendLine("<li><a><span style='color:red'>No Room Found</span></a></li>")
                                 sb.AppendLine("</Ul>")
                             End If
                         Else
                             sb.AppendLine("<Ul>")
-                            sb.AppendLine("<li><a><span style='color:red'>No Room Found</span></a><li>")
+                            sb.AppendLine("<li><a><span style='color:red'>No Room Found</span></a></li>")
                             sb.AppendLine("</Ul>")
                         End If
 

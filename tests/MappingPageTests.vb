@@ -76,10 +76,11 @@ Public Class MappingPageTests
         Dim list = browser.LoadAjax("Room", "room", "")
         Assert.Contains("InsertRooms('CT Room','" & RoomId("CT Room") & "','First floor')", list)
         Assert.Contains("X-Ray <span style='color:red'>Room</span> 1", list)
+        Assert.Matches("1</a></li>\s*</Ul>\s*""}$", list)
         Assert.DoesNotContain("Consulting", list)
         Assert.DoesNotContain("MRI", list)
         Assert.DoesNotContain("CT Room", browser.LoadAjax("Room", "room", RoomId("CT Room")))
-        Assert.Contains("No Room Found", browser.LoadAjax("Room", "consulting", ""))
+        Assert.Contains("No Room Found</span></a></li>", browser.LoadAjax("Room", "consulting", ""))
     End Sub
 
     <Fact>
@@ -87,8 +88,9 @@ Public Class MappingPageTests
         Dim browser As New Browser(True)
         Dim list = browser.LoadAjax("Equipment", "scan", "")
         Assert.Contains("InsertEquipments('CT Scanner','CT1','CT')", list)
+        Assert.Matches("</li>\s*</Ul>\s*""}$", list)
         Assert.DoesNotContain("MRI", list)
-        Assert.Contains("No Equipment Found", browser.LoadAjax("Equipment", "scan", "CT1"))
+        Assert.Contains("No Equipment Found</span></a></li>", browser.LoadAjax("Equipment", "scan", "CT1"))
     End Sub
 
     <Fact>

@@ -150,6 +150,7 @@ Partial Class DisplaySystem_TVRadiologyEquipmentMapping
         Catch ex As Exception
             Dim _logGenFun As New GenFunction
             _logGenFun.AddToLogFile("Method : " & System.Reflection.MethodInfo.GetCurrentMethod.Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
+            _GenFun.RunScript(Me, "ShowError('Error','Failed to save mapping');", True)
         End Try
     End Sub
 #Region "BtnClose Onclick"
@@ -214,6 +215,7 @@ Partial Class DisplaySystem_TVRadiologyEquipmentMapping
         Catch ex As Exception
             Dim _logGenFun As New GenFunction
             _logGenFun.AddToLogFile("Method : " & System.Reflection.MethodInfo.GetCurrentMethod.Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
+            _GenFun.RunScript(Me, "ShowError('Error','Failed to delete mapping');", True)
         End Try
     End Sub
     Protected Sub btnAdd_Click(sender As Object, e As ImageClickEventArgs) Handles btnAdd.Click

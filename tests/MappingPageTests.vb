@@ -94,7 +94,7 @@ Public Class MappingPageTests
     End Sub
 
     <Fact>
-    Public Sub Save_AsksForRoomAndEquipment_ThenSavesTheMapping()
+    Public Sub Save_AsksForRoomAndEquipment_ThenSavesTheMapping_OrSaysItFailed()
         Dim browser As New Browser(True)
         browser.Open()
         browser.ClickAdd()
@@ -106,6 +106,10 @@ Public Class MappingPageTests
         Assert.DoesNotContain("id=""divEntry""", browser.Html)
         Assert.Matches("<td>CT Room</td>\s*<td>CT Scanner<input", browser.Html)
         Assert.Equal("CL1 CT1 RAD U1", Sql("SELECT concat_ws(' ', mh_code, eq_code, tmn_type, user_code) FROM tv_room_mapping"))
+        browser.ClickAdd()
+        ' The equipment picked is taken off the clinic's list before the save.
+        browser.Post("btSave", "Save", "hdnRoomSlNo", RoomId("CT Room"), "hdnEqCode", "XR2")
+        Assert.Contains("ShowError('Error','Failed to save mapping');", browser.Html)
     End Sub
 
     <Fact>

@@ -35,7 +35,7 @@ Partial Class DisplaySystem_TVRadiologyEquipmentMapping
         End Try
     End Sub
 
-#Region "FillEnquiryRepeater"
+#Region "FillRepeater"
     Public Sub FillRepeater()
         Try
             Dim _DtMh As DataTable
@@ -238,7 +238,7 @@ Partial Class DisplaySystem_TVRadiologyEquipmentMapping
         Dim _PAssessmentBLL As New PAssessmentBLL
         Dim _InvestigationBLL As New InvestigationBLL
         Dim _InsuranceBLL As New InsuranceBLL
-        Dim _DtAccountItems As New DataTable
+        Dim _DtSearchItems As New DataTable
         Dim sb As New StringBuilder
         sb.Append("")
         Try
@@ -252,10 +252,10 @@ Partial Class DisplaySystem_TVRadiologyEquipmentMapping
                     Case "Equipment"
 
                         Dim _TVDisplaySystemBLL As New TVDisplaySystemBLL
-                        _DtAccountItems = _TVDisplaySystemBLL.GetRadEquipments(paramData("ClinicId"), paramData("sFilter").ToUpper.Replace("'", "''"), paramData("SelId").Trim)
-                        If _DtAccountItems.Rows.Count > 0 Then
+                        _DtSearchItems = _TVDisplaySystemBLL.GetRadEquipments(paramData("ClinicId"), paramData("sFilter").ToUpper.Replace("'", "''"), paramData("SelId").Trim)
+                        If _DtSearchItems.Rows.Count > 0 Then
                             sb.AppendLine("<Ul>")
-                            For Each row As DataRow In _DtAccountItems.Rows
+                            For Each row As DataRow In _DtSearchItems.Rows
                                 sb.AppendLine("<li><a href=""javascript:void(0)"" onclick=""javascript:InsertEquipments('" & JsArg(row("EQ_NAME")) & "','" & JsArg(row("EQ_CODE")) & "','" & JsArg(row("EQ_TYPE")) & "');"">" & Highlight(row("EQ_NAME"), paramData("sFilter").ToString()) & "</a></li>")
                             Next
                             sb.AppendLine("</Ul>")
@@ -268,9 +268,9 @@ Partial Class DisplaySystem_TVRadiologyEquipmentMapping
 
                         Dim _TVDisplaySystemBLL As New TVDisplaySystemBLL
 
-                        _DtAccountItems = _TVDisplaySystemBLL.GetTVConsultingRoomsforSearch(paramData("ClinicId"), paramData("sFilter").ToUpper.Replace("'", "''"), paramData("SelId").Trim, "EQ")
-                        If _DtAccountItems.Select("TRC_TYPE='RDR'").Count > 0 Then
-                            Dim _dtroomType = _DtAccountItems.Select("TRC_TYPE='RDR'").CopyToDataTable
+                        _DtSearchItems = _TVDisplaySystemBLL.GetTVConsultingRoomsforSearch(paramData("ClinicId"), paramData("sFilter").ToUpper.Replace("'", "''"), paramData("SelId").Trim, "EQ")
+                        If _DtSearchItems.Select("TRC_TYPE='RDR'").Count > 0 Then
+                            Dim _dtroomType = _DtSearchItems.Select("TRC_TYPE='RDR'").CopyToDataTable
                             If _dtroomType.Rows.Count > 0 Then
                                 sb.AppendLine("<Ul>")
                                 For Each row As DataRow In _dtroomType.Rows

@@ -65,11 +65,10 @@ Partial Class DisplaySystem_TVRadiologyEquipmentMapping
     Private Sub FillClinic()
 
         Dim _objHospitalBLL As New HospitalBLL
-        Dim _objHospitalDto As New HospitalDto
+        Dim _objHospitalDto As HospitalDto
         Dim _objctr As New Criteria
         _objHospitalDto = _objHospitalBLL.Retrieve(_objctr).ElementAtOrDefault(0)
         If _objHospitalDto.CentralHospital = False Then
-            Dim hocode = Session("HoCode")
             Dim _Dt As DataTable
             ddlClinic.Enabled = False
             _Dt = _objHospitalBLL.RetrieveAsDt
@@ -133,7 +132,6 @@ Partial Class DisplaySystem_TVRadiologyEquipmentMapping
                 .UserCode = Session("usercode")
                 .RmdEdDate = DateTime.Now
             End With
-            ID = ""
             ID = _TVDisplaySystemBLL.SaveDisplayRoomMapping(_TVDisplayRoomsMappingDto, "RAD")
             If ID Then
                 ClearAll()
@@ -238,9 +236,8 @@ Partial Class DisplaySystem_TVRadiologyEquipmentMapping
         Dim _PAssessmentBLL As New PAssessmentBLL
         Dim _InvestigationBLL As New InvestigationBLL
         Dim _InsuranceBLL As New InsuranceBLL
-        Dim _DtSearchItems As New DataTable
+        Dim _DtSearchItems As DataTable
         Dim sb As New StringBuilder
-        sb.Append("")
         Try
             If IsNothing(HttpContext.Current.Session("HoCode")) Then
                 sb.AppendLine("<Ul>")
@@ -256,7 +253,7 @@ Partial Class DisplaySystem_TVRadiologyEquipmentMapping
                         If _DtSearchItems.Rows.Count > 0 Then
                             sb.AppendLine("<Ul>")
                             For Each row As DataRow In _DtSearchItems.Rows
-                                sb.AppendLine("<li><a href=""javascript:void(0)"" onclick=""javascript:InsertEquipments('" & JsArg(row("EQ_NAME")) & "','" & JsArg(row("EQ_CODE")) & "','" & JsArg(row("EQ_TYPE")) & "');"">" & Highlight(row("EQ_NAME"), paramData("sFilter").ToString()) & "</a></li>")
+                                sb.AppendLine("<li><a href=""javascript:void(0)"" onclick=""javascript:InsertEquipments('" & JsArg(row("EQ_NAME")) & "','" & JsArg(row("EQ_CODE")) & "','" & JsArg(row("EQ_TYPE")) & "');"">" & Highlight(row("EQ_NAME"), paramData("sFilter")) & "</a></li>")
                             Next
                             sb.AppendLine("</Ul>")
                         Else
@@ -274,7 +271,7 @@ Partial Class DisplaySystem_TVRadiologyEquipmentMapping
                             If _dtroomType.Rows.Count > 0 Then
                                 sb.AppendLine("<Ul>")
                                 For Each row As DataRow In _dtroomType.Rows
-                                    sb.AppendLine("<li><a href=""javascript:void(0)"" onclick=""javascript:InsertRooms('" & JsArg(row("TRC_DISPLAYNAME")) & "','" & JsArg(row("TRN_SLNO")) & "','" & JsArg(row("TRC_DESC")) & "');"">" & Highlight(row("TRC_DISPLAYNAME"), paramData("sFilter").ToString()) & "</a></li>")
+                                    sb.AppendLine("<li><a href=""javascript:void(0)"" onclick=""javascript:InsertRooms('" & JsArg(row("TRC_DISPLAYNAME")) & "','" & JsArg(row("TRN_SLNO")) & "','" & JsArg(row("TRC_DESC")) & "');"">" & Highlight(row("TRC_DISPLAYNAME"), paramData("sFilter")) & "</a></li>")
                                 Next
                                 sb.AppendLine("</Ul>")
                             Else

@@ -233,9 +233,6 @@ Partial Class DisplaySystem_TVRadiologyEquipmentMapping
 
     <WebMethod(EnableSession:=True)> _
     Public Shared Function LoadAjax(ByVal paramData As Dictionary(Of String, String)) As String
-        Dim _PAssessmentBLL As New PAssessmentBLL
-        Dim _InvestigationBLL As New InvestigationBLL
-        Dim _InsuranceBLL As New InsuranceBLL
         Dim _DtSearchItems As DataTable
         Dim sb As New StringBuilder
         Try

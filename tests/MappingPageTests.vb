@@ -107,7 +107,7 @@ Public Class MappingPageTests
         Assert.Matches("<td>CT Room</td>\s*<td>CT Scanner<input", browser.Html)
         Assert.Equal("CL1 CT1 RAD U1", Sql("SELECT concat_ws(' ', mh_code, eq_code, tmn_type, user_code) FROM tv_room_mapping"))
         browser.ClickAdd()
-        ' The equipment picked is taken off the clinic's list before the save.
+        ' Equipment that is not in the clinic's list makes the save fail.
         browser.Post("btSave", "Save", "hdnRoomSlNo", RoomId("CT Room"), "hdnEqCode", "XR2")
         Assert.Contains("ShowError('Error','Failed to save mapping');", browser.Html)
     End Sub
